@@ -27,9 +27,9 @@ Public Class frmMain
             port1.RtsEnable = True
             Dim Cmd As String = "Who()"
             WriteCmd(port1, Cmd)
-            Dim Ans As String = ReadCOM(port1, 2)
-            ' The reply must match exactly, with no extra characters, or Run stays disabled.
-            If Ans = "OK:SIScope" Then
+            Dim Ans As String = ReadCOM(port1, 10)
+            ' The whole reply must be "OK:SIScope", bar a line terminator, or Run stays disabled.
+            If Ans.TrimEnd() = "OK:SIScope" Then
                 Me.RichTextBox1.AppendText("AD変換ボードが見つかりました。" & vbCrLf)
                 Me.btnRun.Enabled = True
             Else
@@ -199,9 +199,9 @@ Public Class frmMain
         'AD変換データアレーに蓄積
         Dim RecvData As String = ReadCOM(port1, WriteSize * 5 - 1)
         'eg."2002,342,4665,...,353,0329"
-        Dim MsgData() As String = RecvData.Split(",")
+        Dim MsgData() As String = RecvData.Split(",".ToCharArray, StringSplitOptions.RemoveEmptyEntries)
         ' The wait target of 350*5-1 = 1749 bytes fits 350 four-character values and 349 commas.
-        ' An empty reply still splits into one empty entry.
+        ' An empty reply, when the data don't come in time, gives no entries.
         For i As Integer = 0 To MsgData.Length - 1
             ' Entries stay strings; Paint converts each with CInt, so a non-numeric entry throws
             ' there.
@@ -241,6 +241,8 @@ Public Class frmMain
             e.Graphics.FillRectangle(Brushes.Red, 30 + SampNum, ADValY, 1, 1)
             SampNum += 1
         Next
+        DrawFont.Dispose()
+        DrawBrush.Dispose()
     End Sub
 
 End Class

@@ -35,7 +35,7 @@ Module ADBoard
     End Sub
 
     Private Function Answer(ByVal Cmd As String, ByVal SignalFile As String) As String
-        If Cmd = "Who()" Then Return "OK:SIScope"
+        If Cmd = "Who()" Then Return "OK:SIScope" & vbLf
         If Cmd = "ReadData()" Then Return String.Join(",", Samples)
         If Not Cmd.StartsWith("ADC(") Then Return "NG" & vbLf
         'ADC(nnnn): nnnn samples from the start of the signal, cycling where it is shorter

@@ -55,6 +55,8 @@ Public Class BoardTests
         StartOn(BoardPort)
         Form.btnRun.PerformClick()
         Assert.Contains("NG", Form.RichTextBox1.Text)
+        ' No data come: nothing is plotted, and the redraw goes through.
+        Form.PictureBox1.DrawToBitmap(New Bitmap(Form.PictureBox1.Width, Form.PictureBox1.Height), Form.PictureBox1.ClientRectangle)
     End Sub
 
 End Class
