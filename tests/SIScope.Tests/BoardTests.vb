@@ -21,7 +21,7 @@ Public Class BoardTests
 
     <Fact>
     Public Sub ChoosingAPortReconnectsAndSavesIt()
-        StartOn("/dev/ttyUSB-none")
+        StartOn(NoPort)
         Form.cmbCom.SelectedItem = BoardPort
         Assert.Contains("AD変換ボードが見つかりました。", Form.RichTextBox1.Text)
         Assert.True(Form.btnRun.Enabled)

@@ -7,6 +7,8 @@ Public MustInherit Class FormTest
 
     Protected Shared ReadOnly IniFile As String = Path.GetTempPath() & "SIScope.ini"
     Protected Form As frmMain
+    ' A port that no cable lays, so it never opens.
+    Protected Const NoPort As String = "/dev/ttyUSB-none"
 
     Protected Sub Start(ByVal ParamArray IniLines As String())
         File.WriteAllLines(IniFile, IniLines, Encoding.Default)

@@ -1,8 +1,6 @@
 Public Class StartTests
     Inherits FormTest
 
-    Private Const NoPort As String = "/dev/ttyUSB-none"
-
     <Fact>
     Public Sub StartsOnThePortOfTheIni()
         StartOn(NoPort)
